@@ -902,7 +902,7 @@ Public Class RptSK5108_Out
                             End If
                             dtbTitle.Rows.Add(drowTitle)
                         End If
-                        If .gudt項目Data(i).mintFlag = 10 Or .gudt項目Data(i).mintFlag = 10 Then
+                        If .gudt項目Data(i).mintFlag = 10 Or .gudt項目Data(i).mintFlag = 11 Then
                             intJ = intJ + 1
                             drowTitle = dtbTitle.NewRow
                             drowTitle.Item("POSY") = .gudt項目Data(i).mintPosY

@@ -218,6 +218,8 @@ Public Class mFrmSK5108
 
         '画面定義読込み
         subXml_画面定義_Read()
+        ' An unreadable definition has closed the form and released the shared objects.
+        If Me.IsDisposed Then Exit Sub
 
         'システムマスタ取得
         gobjSystm.subシステム_Clear_All()

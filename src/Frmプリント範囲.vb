@@ -263,9 +263,10 @@ Public Class Frmプリント範囲
         subKey(intKey)
     End Sub
 
-    ''' <summary>A function key: F3 resets the entries, Shift+F1 changes the staff; each enabled key goes to the host.</summary>
+    ''' <summary>Each enabled function key goes to the host; then F3 resets the entries and Shift+F1 changes the staff.</summary>
     Private Sub subKey(ByVal intKey As Integer)
         If Not Fkey(intKey) Then Exit Sub
+        RaiseEvent Frmプリント範囲_Out(intKey)
         Select Case intKey
             Case 3
                 sub初期値設定()
@@ -274,7 +275,6 @@ Public Class Frmプリント範囲
             Case 13
                 sub担当者変更(InputBox("担当者番号を入力してください。", "担当者", Format(glngIni担当者, "00000")))
         End Select
-        RaiseEvent Frmプリント範囲_Out(intKey)
     End Sub
 
     ''' <summary>Takes the staff number when the staff master has it; the header follows.</summary>

@@ -1,0 +1,11 @@
+#!/bin/sh
+# Stand-in printer for this machine: Debian's CUPS with the cups-pdf driver, a queue named PDF that
+# writes each printed job as a PDF file under /var/spool/cups-pdf/ANONYMOUS (or ~/PDF for a user).
+set -e
+if ! command -v cupsd >/dev/null 2>&1 || [ ! -e /usr/lib/cups/backend/cups-pdf ]; then
+  apt-get install -y -qq cups printer-driver-cups-pdf >/dev/null
+fi
+lpstat -r >/dev/null 2>&1 || { cupsd; sleep 1; }
+lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -E -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd
+lpadmin -d PDF
+echo "printer PDF ready"

@@ -62,15 +62,21 @@ Public Class Document
         Return bmp
     End Function
 
-    ''' <summary>Prints every page on the named printer (the default printer when the name is empty).</summary>
+    ''' <summary>
+    ''' Prints every page, as its drawn image, on the named printer (the default printer when the
+    ''' name is empty). Landscape pages are turned onto portrait paper, as a printer turns them.
+    ''' </summary>
     Public Sub Print(ByVal strPrinter As String)
         Dim intPage As Integer = 0
         Using pd As New PrintDocument
             If strPrinter <> "" Then pd.PrinterSettings.PrinterName = strPrinter
-            pd.DefaultPageSettings.Landscape = PageWidth > PageHeight
             AddHandler pd.PrintPage,
                 Sub(sender As Object, e As PrintPageEventArgs)
-                    DrawPage(e.Graphics, intPage, e.Graphics.DpiX)
+                    Using bmp = PageImage(intPage, 150)
+                        If PageWidth > PageHeight Then bmp.RotateFlip(RotateFlipType.Rotate90FlipNone)
+                        e.Graphics.PageUnit = GraphicsUnit.Inch
+                        e.Graphics.DrawImage(bmp, 0, 0, Math.Min(PageWidth, PageHeight), Math.Max(PageWidth, PageHeight))
+                    End Using
                     intPage += 1
                     e.HasMorePages = intPage < Pages.Count
                 End Sub

@@ -1,0 +1,102 @@
+''' <summary>Issue 5: preview, print, PDF, settings, and the report's own rules, on db/sample.sql.</summary>
+Public Class ReportTests
+
+    Private Shared ReadOnly SJIS As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")
+
+    ''' <summary>Starts with every store and season ticked and the sample's dates.</summary>
+    Private Shared Sub StartAll(Optional ByVal strDef As String = Nothing)
+        UI.StartApp(strDef)
+        UI.Tick(UI.WaitForm(Function(f) f.Text = "店舗選択"), 1, 2, 3)
+        UI.Post(Sub() gFrmプリント範囲.Sub季節自由選択())
+        UI.Tick(UI.WaitForm(Function(f) f.Text = "季節選択"), 1, 2)
+        UI.Run(Sub()
+                   gFrmプリント範囲.txt年月日２From.Text = "2026/12/15"
+                   gFrmプリント範囲.txt年月日３From.Text = "2026/11/21"
+                   gFrmプリント範囲.txt年月日３To.Text = "2026/12/20"
+               End Sub)
+    End Sub
+
+    ''' <summary>The texts of a page as drawn, in order.</summary>
+    Private Shared Function Texts(ByVal doc As DataDynamics.ActiveReports.Document, ByVal intPage As Integer) As List(Of String)
+        Return doc.Pages(intPage).Items.Where(Function(i) i.Kind = 0).Select(Function(i) i.Text).ToList()
+    End Function
+
+    Private Shared Function Message() As String
+        Return UI.Run(Function() gFrmプリント範囲.CntFP.Controls.OfType(Of Label).First().Text)
+    End Function
+
+    <Fact>
+    Public Sub F5_PreviewShowsCriteriaHeadingsRowsAndTotals()
+        StartAll()
+        UI.Key(5)
+        Dim frm = UI.WaitForm(Of mFrmRptPrint)()
+        Dim doc = UI.Run(Function() frm.Controls.OfType(Of DataDynamics.ActiveReports.Viewer).First().Document)
+        UI.Run(Sub() doc.PageImage(0, 96).Save("/tmp/sk5108-preview.png"))
+        Dim lst = Texts(doc, 0)
+        Assert.Equal({"ｱｲﾃﾑ", "名称", "店舗合計", "店売率", "売上上代", "実売上", "構成比", "売上下代", "在庫上代", "構成比", "ロス額", "オフ率", "粗利額", "粗利率", "在庫回転", "ロス率"},
+                     doc.Pages(0).Items.Where(Function(i) i.Kind = 0 AndAlso Math.Abs(i.Top - 1.92) < 0.01).OrderBy(Function(i) i.Left).Select(Function(i) i.Text).ToArray())
+        Assert.Contains(lst, Function(t) t.StartsWith("店舗コード:"))
+        Assert.Contains("自由選択", lst)
+        Assert.Contains("2026/11/21", lst)
+        '97 / department 10: 店舗合計 28,000, 店売率 46%, 売上上代 15,000, 実売上 13,000, 構成比 81%, ... 在庫回転 200.00, ロス率 15%
+        Dim intRow = lst.IndexOf("メンズ")
+        Assert.Equal({"メンズ", "15,000", "13,000", "4,500", "100,000", "2,000", "13%", "8,500", "65%", "200.00", "74%", "81%", "46%", "28,000", "15%"}, lst.Skip(intRow).Take(15).ToArray())
+        Assert.Contains("WEAR", lst)
+        Assert.Contains("ZAKKA", lst)
+        Assert.Contains("etc", lst)
+        Assert.Contains("アウトレット合計", doc.Pages.SelectMany(Function(p) p.Items).Select(Function(i) i.Text))
+        Assert.Contains(doc.Pages(0).Items, Function(i) i.Kind = 3)
+        UI.Run(Sub() frm.Close())
+        UI.EndApp()
+    End Sub
+
+    <Fact>
+    Public Sub F6_PrintsOnThePrinter_F17_ChoosesIt()
+        Dim strOut As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
+        StartAll()
+        UI.Key(17)
+        Dim frm = UI.WaitForm(Of FrmSK5108_設定)()
+        UI.Run(Sub()
+                   frm.Controls.OfType(Of ComboBox).First().Text = "PDF"
+                   frm.Controls.OfType(Of Button).First(Function(b) b.Text = "OK").PerformClick()
+               End Sub)
+        UI.Wait(Function() Not frm.Visible, "settings closed")
+        Assert.Equal({"PDF", "PDF"}, UI.Run(Function() {gstrPrinterNm, gFrmプリント範囲.CntHP.mcntHP_NAME(11)}))
+        Assert.Contains("<Xmlプリンター>PDF</Xmlプリンター>", File.ReadAllText(UI.DefFile, SJIS))
+        Dim intBefore As Integer = If(Directory.Exists(strOut), Directory.GetFiles(strOut).Length, 0)
+        UI.Key(6)
+        UI.Wait(Function() Message() = "印刷が終了しました。", "message 25")
+        UI.Wait(Function() Directory.Exists(strOut) AndAlso Directory.GetFiles(strOut).Length > intBefore, "printed file")
+        UI.EndApp()
+        UI.StartApp(File.ReadAllText(UI.DefFile, SJIS))
+        Assert.Equal("PDF", UI.Run(Function() gstrPrinterNm))
+        UI.Tick(UI.WaitForm(Function(f) f.Text = "店舗選択"))
+        UI.EndApp()
+    End Sub
+
+    <Fact>
+    Public Sub F7_WritesThePdf_CancelWritesNothing_NoDataHasNoPreview()
+        Dim strFile As String = Path.Combine(Path.GetTempPath(), "sk5108.pdf")
+        If File.Exists(strFile) Then File.Delete(strFile)
+        StartAll()
+        UI.Key(7)
+        UI.AnswerFileDialog(Nothing)
+        UI.Run(Sub() Application.DoEvents())
+        Assert.False(File.Exists(strFile))
+        UI.Key(7)
+        UI.AnswerFileDialog(strFile)
+        UI.Wait(Function() File.Exists(strFile) AndAlso Not UI.Forms().Any(Function(f) TypeOf f Is mFrmRptPrint), "pdf")
+        Dim strPdf As String = Text.Encoding.ASCII.GetString(File.ReadAllBytes(strFile))
+        Assert.StartsWith("%PDF-1.4", strPdf)
+        Assert.Contains("/Type /Pages /Kids [3 0 R 6 0 R ] /Count 2", strPdf)
+        Assert.Equal("1", UI.Run(Function() gobjCommDB.Xml初期設定.XmlPrintNo))
+        UI.Post(Sub() gFrmプリント範囲.Sub店舗自由選択())
+        UI.Tick(UI.WaitForm(Function(f) f.Text = "店舗選択"))
+        UI.Key(5)
+        Assert.Equal("該当するデータがありません。", UI.AnswerMsgBox())
+        UI.Run(Sub() Application.DoEvents())
+        Assert.DoesNotContain(UI.Forms(), Function(f) TypeOf f Is mFrmRptPrint)
+        UI.EndApp()
+    End Sub
+
+End Class

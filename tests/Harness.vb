@@ -165,6 +165,7 @@ Public Class UI
                 Next
                 frm.Close()
             End Sub)
+        Wait(Function() Not frm.Visible, "pick list closed")
     End Sub
 
     ''' <summary>F1, then waits until the program has ended.</summary>

@@ -99,4 +99,36 @@ Public Class ReportTests
         UI.EndApp()
     End Sub
 
+    <Fact>
+    Public Sub ReportRules_RatiosGroupsStripesAndCriteriaOrder()
+        UI.StartApp(QueryTests.Def("Xml店舗", "0011"))
+        UI.Tick(UI.WaitForm(Function(f) f.Text = "店舗選択"))
+        Dim doc = UI.Run(Function()
+                             gdtbMain.Clear()
+                             gdtbTotal.Clear()
+                             For Each r In {({97, 10, 1, 0, 100, 50, 20, -5, 10}), ({97, 91, 2, 80, 100, 50, 20, 5, 0}), ({97, 92, 2, 80, 0, 0, 0, 0, 0}), ({98, 10, 1, 10, 10, 10, 1, 1, 1})}
+                                 gdtbMain.Rows.Add(r(0), r(1), r(2), r(3), 0, r(4), r(5), r(6), r(7), 0, r(8))
+                             Next
+                             gdtbTotal.Rows.Add(97, 100, 10)
+                             gintDateSA = 30
+                             Dim rpt As New RptSK5108_Out
+                             rpt.Run()
+                             Return rpt.Document
+                         End Function)
+        Dim lstItems = doc.Pages(0).Items
+        Dim lst = lstItems.Where(Function(i) i.Kind = 0).Select(Function(i) i.Text).ToList()
+        'row 97/10: TURKEI 0 leaves 店売率 blank, LOSS -5 leaves both loss ratios blank; ZUKEI share 10 of 10
+        Dim intRow = lst.IndexOf("メンズ")
+        Assert.Equal({"100", "50", "0", "10", "-5", "", "20", "40%", "3.00", "100%", "50%", "", "0", ""}, lst.Skip(intRow + 1).Take(14).ToArray())
+        'a group per class and group: WEAR under 97 and again under 98, ZAKKA once
+        Assert.Equal(2, lst.Where(Function(t) t = "WEAR").Count)
+        Assert.Equal(1, lst.Where(Function(t) t = "ZAKKA").Count)
+        'stripes restart with each class: three rows of 97, then 98 starts again with WhiteSmoke
+        Assert.Equal({Color.WhiteSmoke, Color.White, Color.WhiteSmoke, Color.WhiteSmoke}, lstItems.Where(Function(i) i.Kind = 2).Select(Function(i) i.Color).ToArray())
+        'criteria rows by POSY: store (flag 11), season, 店頭投入日, 在庫基準日, 売上対象期間
+        Dim lstNames = lstItems.Where(Function(i) i.Kind = 0 AndAlso i.Left < 1 AndAlso i.Top > 0.9 AndAlso i.Top < 1.8).OrderBy(Function(i) i.Top).Select(Function(i) i.Text.Trim).ToArray()
+        Assert.Equal({"店舗コード:", "シーズン:", "店頭投入日", "在庫基準日:", "売上対象期間:"}, lstNames)
+        UI.EndApp()
+    End Sub
+
 End Class

@@ -3,19 +3,6 @@ Public Class ReportTests
 
     Private Shared ReadOnly SJIS As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")
 
-    ''' <summary>Starts with every store and season ticked and the sample's dates.</summary>
-    Private Shared Sub StartAll(Optional ByVal strDef As String = Nothing)
-        UI.StartApp(strDef)
-        UI.Tick(UI.WaitForm(Function(f) f.Text = "店舗選択"), 1, 2, 3)
-        UI.Post(Sub() gFrmプリント範囲.Sub季節自由選択())
-        UI.Tick(UI.WaitForm(Function(f) f.Text = "季節選択"), 1, 2)
-        UI.Run(Sub()
-                   gFrmプリント範囲.txt年月日２From.Text = "2026/12/15"
-                   gFrmプリント範囲.txt年月日３From.Text = "2026/11/21"
-                   gFrmプリント範囲.txt年月日３To.Text = "2026/12/20"
-               End Sub)
-    End Sub
-
     ''' <summary>The texts of a page as drawn, in order.</summary>
     Private Shared Function Texts(ByVal doc As DataDynamics.ActiveReports.Document, ByVal intPage As Integer) As List(Of String)
         Return doc.Pages(intPage).Items.Where(Function(i) i.Kind = 0).Select(Function(i) i.Text).ToList()
@@ -27,7 +14,7 @@ Public Class ReportTests
 
     <Fact>
     Public Sub F5_PreviewShowsCriteriaHeadingsRowsAndTotals()
-        StartAll()
+        QueryTests.StartAll()
         UI.Key(5)
         Dim frm = UI.WaitForm(Of mFrmRptPrint)()
         Dim doc = UI.Run(Function() frm.Controls.OfType(Of DataDynamics.ActiveReports.Viewer).First().Document)
@@ -53,7 +40,7 @@ Public Class ReportTests
     <Fact>
     Public Sub F6_PrintsOnThePrinter_F17_ChoosesIt()
         Dim strOut As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
-        StartAll()
+        QueryTests.StartAll()
         UI.Key(17)
         Dim frm = UI.WaitForm(Of FrmSK5108_設定)()
         UI.Run(Sub()
@@ -78,7 +65,7 @@ Public Class ReportTests
     Public Sub F7_WritesThePdf_CancelWritesNothing_NoDataHasNoPreview()
         Dim strFile As String = Path.Combine(Path.GetTempPath(), "sk5108.pdf")
         If File.Exists(strFile) Then File.Delete(strFile)
-        StartAll()
+        QueryTests.StartAll()
         UI.Key(7)
         UI.AnswerFileDialog(Nothing)
         UI.Run(Sub() Application.DoEvents())

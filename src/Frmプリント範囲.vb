@@ -85,6 +85,8 @@ Public Class Frmプリント範囲
     ''' <summary>Builds the controls from the definition arrays the host has handed over.</summary>
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
         Dim intI As Integer
+        '担当者: the program's, until Shift+F1 changes it
+        glngIni担当者 = ModGlobal.glngIni担当者
         For intI = 1 To 23
             Dim intItem As Integer = intI
             Dim udt As udt項目Data = gudt項目Data(intI)

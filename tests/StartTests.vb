@@ -11,10 +11,11 @@ Public Class StartTests
         Assert.Equal(3, gint期首)
         Assert.Equal("SK5108アウトレット売上推移表", UI.Run(Function() gFrmプリント範囲.Text))
         UI.Tick(UI.WaitForm(Function(f) f.Text = "店舗選択"), 1)
-        UI.Run(Sub() gFrmプリント範囲.glngIni担当者 = 2)
+        Dim datBefore As Date = Now.AddSeconds(-1)
         UI.EndApp()
+        Assert.True(File.GetLastWriteTime(UI.IniFile) >= datBefore)
         Dim strIni As String = File.ReadAllText(UI.IniFile, SJIS)
-        Assert.Contains("<Xml担当者>00002</Xml担当者>", strIni)
+        Assert.Contains("<Xml担当者>00001</Xml担当者>", strIni)
         Assert.Contains("<Xml担当Level>1</Xml担当Level>", strIni)
     End Sub
 

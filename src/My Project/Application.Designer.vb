@@ -14,6 +14,8 @@ Namespace My
 
         Protected Overrides Sub OnCreateMainForm()
             Me.MainForm = Global.SK5108.mFrmSK5108
+            ' Under Mono the application context outlives its main form: end the loop with it.
+            AddHandler Me.MainForm.FormClosed, Sub() Global.System.Windows.Forms.Application.ExitThread()
         End Sub
 
     End Class

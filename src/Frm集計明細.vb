@@ -140,7 +140,6 @@ Public Class Frm集計明細
 
         For Each intItem In lst取得
             If gblnCancel Then Exit Sub
-            Dim strTable As String = mdic取得(intItem).Item2
             Using cmd As New Npgsql.NpgsqlCommand With {.Connection = gcnnMate}
                 cmd.CommandText = FncSQL(intItem, lstGroup, lst明細, cmd)
                 mcmd = cmd

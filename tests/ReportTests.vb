@@ -39,7 +39,7 @@ Public Class ReportTests
 
     <Fact>
     Public Sub F6_PrintsOnThePrinter_F17_ChoosesIt()
-        Dim strOut As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
+        Dim strOut As String = Path.Combine("/var/spool/cups-pdf", Environment.UserName)
         QueryTests.StartAll()
         UI.Key(17)
         Dim frm = UI.WaitForm(Of FrmSK5108_設定)()

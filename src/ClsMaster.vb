@@ -107,7 +107,6 @@ Public Class Cls日付管理
             datEnd = New Date(datBase.Year, datBase.Month, mint締日).AddMonths(1)
         End If
         Dim datStart As Date = datEnd.AddDays(1).AddMonths(-1)
-        If mint締日 = 0 OrElse mint締日 >= 28 Then datStart = New Date(datEnd.Year, datEnd.Month, 1)
         mintStart月日付 = CInt(datStart.ToString("yyyyMMdd"))
         mintEnd月日付 = CInt(datEnd.ToString("yyyyMMdd"))
     End Sub

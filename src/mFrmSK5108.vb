@@ -251,6 +251,9 @@ Public Class mFrmSK5108
 
         Dim intI As Integer
 
+        ' Load has closed the form after an unreadable definition; Mono still raises Shown.
+        If Me.IsDisposed Then Exit Sub
+
         With gFrmプリント範囲
 
             AddHandler .Frmプリント範囲_ShownGo, AddressOf gFrmプリント範囲_ShownGo

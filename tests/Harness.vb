@@ -52,7 +52,14 @@ Public Class UI
 
     ''' <summary>Starts a on the UI thread and returns at once (for what opens a modal window).</summary>
     Public Shared Sub Post(ByVal a As Action)
-        mpump.BeginInvoke(a)
+        'Mono drops what a BeginInvoke'd call lets out: keep it as the program's failure.
+        mpump.BeginInvoke(Sub()
+                              Try
+                                  a()
+                              Catch ex As Exception
+                                  Failure = ex
+                              End Try
+                          End Sub)
     End Sub
 
     Public Shared Sub Wait(ByVal cond As Func(Of Boolean), Optional ByVal strWhat As String = "condition")

@@ -36,6 +36,7 @@ Public Class StartTests
         UI.StartApp("<not a definition", blnStoreList:=False)
         Assert.Equal("画面定義ファイルが読めません。", UI.AnswerMsgBox())
         UI.Wait(Function() gFrmプリント範囲 Is Nothing, "program end")
+        Assert.Null(UI.Failure)
     End Sub
 
     <Fact>

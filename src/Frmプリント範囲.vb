@@ -211,7 +211,7 @@ Public Class Frmプリント範囲
             If intI = 16 Then
                 blnOK = Not blnTo OrElse String.CompareOrdinal(strFrom.Trim, strTo.Trim) <= 0
             ElseIf gudt項目Data(intI).mintNoteFlag = 2 Then
-                blnOK = FncDateOK(strFrom) AndAlso (Not blnTo OrElse (FncDateOK(strTo) AndAlso
+                blnOK = FncDateOK(strFrom, intI) AndAlso (Not blnTo OrElse (FncDateOK(strTo, intI) AndAlso
                     CLng(Replace(strFrom, "/", "")) <= CLng(Replace(strTo, "/", ""))))
             Else
                 blnOK = FncDigits(strFrom) AndAlso (Not blnTo OrElse (FncDigits(strTo) AndAlso CDec(strFrom) <= CDec(strTo)))
@@ -239,10 +239,13 @@ Public Class Frmプリント範囲
         Return str <> "" AndAlso str.All(Function(c) c >= "0"c AndAlso c <= "9"c)
     End Function
 
-    ''' <summary>A date yyyy/MM/dd or yyyyMMdd, or one of the start values 0000/00/00 and 9999/99/99.</summary>
-    Private Shared Function FncDateOK(ByVal str As String) As Boolean
+    ''' <summary>
+    ''' A date yyyy/MM/dd or yyyyMMdd, or one of the start values 0000/00/00 and 9999/99/99; not for
+    ''' the sales period (item 22), whose days the fetch counts.
+    ''' </summary>
+    Private Shared Function FncDateOK(ByVal str As String, ByVal intItem As Integer) As Boolean
         Dim dat As Date
-        Return str = "0000/00/00" OrElse str = "9999/99/99" OrElse
+        Return (intItem <> 22 AndAlso (str = "0000/00/00" OrElse str = "9999/99/99")) OrElse
             Date.TryParseExact(str, {"yyyy/MM/dd", "yyyyMMdd"}, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, dat)
     End Function
 

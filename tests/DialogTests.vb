@@ -75,7 +75,8 @@ Public Class DialogTests
         Dim txtSales As Func(Of TextBox) = Function() gFrmプリント範囲.txt年月日３From
         Type(Function() gFrmプリント範囲.txt店舗To, "6")
         For Each c In {Tuple.Create(txtStore, "5", "1a"), Tuple.Create(txtSales, "2026/11/21", "2026/13/45"),
-                       Tuple.Create(txtSales, "2026/11/21", "2099/12/31"), Tuple.Create(txtStore, "5", "7")}
+                       Tuple.Create(txtSales, "2026/11/21", "2099/12/31"), Tuple.Create(txtStore, "5", "7"),
+                       Tuple.Create(txtSales, "2026/11/21", "0000/00/00")}
             Type(c.Item1, c.Item2)
             Assert.False(UI.Run(Function() gFrmプリント範囲.mblnERR_On))
             Type(c.Item1, c.Item3)

@@ -43,10 +43,21 @@ Public Class mFrmRptPrint
                 mviewer.Document = rpt.Document
                 subPage(0)
             Case 2
-                rpt.Document.Print(If(gstrPrinterNm <> "", gstrPrinterNm, gstrIniプリンター))
+                Dim strPrinter As String = If(gstrPrinterNm <> "", gstrPrinterNm, gstrIniプリンター)
+                Try
+                    rpt.Document.Print(strPrinter)
+                Catch ex As Exception
+                    'a printer that is not installed
+                    MsgBox("プリンター " & strPrinter & " に印刷できませんでした。")
+                End Try
                 Close()
             Case Else
-                rpt.Document.ExportPdf(gobjCommDB.mstrCSV_Write_File_Name)
+                Try
+                    rpt.Document.ExportPdf(gobjCommDB.mstrCSV_Write_File_Name)
+                Catch ex As Exception
+                    'a file that cannot be written, as the CSV reports it
+                    If gobjCommDB.FncGET_MSG(20, 20) Then MsgBox(gobjCommDB.mstrMsg_1)
+                End Try
                 Close()
         End Select
     End Sub

@@ -121,11 +121,25 @@ Public Class UI
             End Sub)
     End Sub
 
-    ''' <summary>Presses function key n (1 to 24) on the range dialog's function panel.</summary>
+    Private Shared mintKeysRunning As Integer
+
+    ''' <summary>
+    ''' Presses function key n (1 to 24) on the range dialog's function panel once, as for a user,
+    ''' the last key's work has ended and the dialog takes clicks again: a modal window that is
+    ''' closing still disables it and drops a click there, and a window's closing may pump one in.
+    ''' </summary>
     Public Shared Sub Key(ByVal intKey As Integer)
         Dim btn As Button = Run(Function() gFrmプリント範囲.CntFP.Controls.OfType(Of Button).
             First(Function(b) b.Top = If(intKey > 12, 26, 60) AndAlso b.Left = 4 + ((intKey - 1) Mod 12) * 83))
-        Post(Sub() btn.PerformClick())
+        Wait(Function() mintKeysRunning = 0 AndAlso btn.CanSelect, "F" & intKey & " enabled")
+        Interlocked.Increment(mintKeysRunning)
+        Post(Sub()
+                 Try
+                     btn.PerformClick()
+                 Finally
+                     Interlocked.Decrement(mintKeysRunning)
+                 End Try
+             End Sub)
     End Sub
 
     ''' <summary>

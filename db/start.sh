@@ -10,8 +10,8 @@ if [ ! -f "$DATA/PG_VERSION" ]; then
   mkdir -p "$DATA"; [ -n "$AS" ] && chown postgres "$DATA"
   $AS "$PGBIN/initdb" -D "$DATA" -A trust -E UTF8 --locale=C -U postgres >/dev/null
 fi
-if ! $AS "$PGBIN/pg_ctl" -D "$DATA" status >/dev/null 2>&1; then
-  $AS "$PGBIN/pg_ctl" -D "$DATA" -l "$DATA/server.log" -w -o "-p 5432 -k /tmp -c listen_addresses=localhost" start >/dev/null
+if ! "$PGBIN/pg_isready" -q -h localhost -p 5432; then
+  $AS "$PGBIN/pg_ctl" -D "$DATA" -l "$DATA/server.log" -w -o "-p 5432 -k $DATA -c listen_addresses=localhost" start >/dev/null
 fi
 psql() { "$PGBIN/psql" -h localhost -p 5432 -U postgres -v ON_ERROR_STOP=1 -q "$@"; }
 psql -tc "SELECT 1 FROM pg_database WHERE datname = 'sk5108'" | grep -q 1 || psql -c "CREATE DATABASE sk5108"

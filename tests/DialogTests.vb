@@ -1,4 +1,4 @@
-''' <summary>Issue 3: the range dialog, its panels, keys, checks and pick lists.</summary>
+''' <summary>The range dialog, its panels, keys, checks and pick lists.</summary>
 Public Class DialogTests
 
     Private Shared mstrEdited As String

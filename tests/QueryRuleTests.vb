@@ -1,4 +1,4 @@
-''' <summary>Issue 4: the rules of Frm集計明細 and of the folding into gdtbMain, on db/sample.sql.</summary>
+''' <summary>The rules of Frm集計明細 and of the folding into gdtbMain, on db/sample.sql.</summary>
 Public Class QueryRuleTests
 
     ''' <summary>Runs the query form with fresh parameters set by setup; the result table.</summary>

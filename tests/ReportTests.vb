@@ -1,4 +1,4 @@
-''' <summary>Issue 5: preview, print, PDF, settings, and the report's own rules, on db/sample.sql.</summary>
+''' <summary>Preview, print, PDF, settings, and the report's own rules, on db/sample.sql.</summary>
 Public Class ReportTests
 
     Private Shared ReadOnly SJIS As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")

@@ -1,4 +1,4 @@
-''' <summary>Issue 2: start, settings, database, screen definition, exit, and the common rules.</summary>
+''' <summary>Start, settings, database, screen definition, exit, and the common rules.</summary>
 Public Class StartTests
 
     Private Shared ReadOnly SJIS As Text.Encoding = Text.Encoding.GetEncoding("Shift_JIS")

@@ -1320,19 +1320,19 @@ Public Class mFrmSK5108
                 p_strX = p_strX & Format(CDec(p_drMain("URKEI")), "0") & ","
 
                 '売上構成比
-                If CDec(p_decUR_Total) <= 0 Or CDec(p_drMain("URKEI")) < 0 Then
+                If p_decUR_Total <= 0 Or CDec(p_drMain("URKEI")) < 0 Then
                     p_strX = p_strX & ("0") & ","
                 Else
-                    p_strX = p_strX & Format(CDec(p_drMain("URKEI")) / CDec(p_decUR_Total) * 100, "0") & ","
+                    p_strX = p_strX & Format(CDec(p_drMain("URKEI")) / p_decUR_Total * 100, "0") & ","
                 End If
 
                 p_strX = p_strX & Format(CDec(p_drMain("DKEI")), "0") & ","
                 p_strX = p_strX & Format(CDec(p_drMain("ZUKEI")), "0") & ","
                 '在庫構成比
-                If CDec(p_decUZ_Total) <= 0 Or CDec(p_drMain("ZUKEI")) < 0 Then
+                If p_decUZ_Total <= 0 Or CDec(p_drMain("ZUKEI")) < 0 Then
                     p_strX = p_strX & ("0") & ","
                 Else
-                    p_strX = p_strX & Format(CDec(p_drMain("ZUKEI")) / CDec(p_decUZ_Total) * 100, "0") & ","
+                    p_strX = p_strX & Format(CDec(p_drMain("ZUKEI")) / p_decUZ_Total * 100, "0") & ","
                 End If
                 p_strX = p_strX & Format(CDec(p_drMain("LOSS")), "0") & ","
 

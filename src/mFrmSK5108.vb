@@ -1130,8 +1130,7 @@ Public Class mFrmSK5108
         '***************************************************************
         'ＣＳＶファイル出力処理
         '***************************************************************
-        Dim Ret1 As String
-        Dim Ret2 As Integer
+        Dim intStatus As Integer
 
         With gobjCommDB
 
@@ -1157,12 +1156,11 @@ Public Class mFrmSK5108
             'ファイルダイアログ表示 
             .pfcCSV_Write_Main()
 
-            Ret1 = .mstrCSV_Write_File_Name
-            Ret2 = .mintCSV_Write_Status
+            intStatus = .mintCSV_Write_Status
 
             ' Status 0 means a file was chosen. Status 1, 2 or any other value only shows a
             ' message and writes nothing.
-            If Ret2 = 0 Then
+            If intStatus = 0 Then
 
                 If fncCSV_Write_Head() Then         'Head部作成
                     If fncCSV_Write_Item() Then    'ItemデータCSV書込み
@@ -1175,12 +1173,12 @@ Public Class mFrmSK5108
                     End If
                 End If
 
-            ElseIf Ret2 = 1 Then
+            ElseIf intStatus = 1 Then
                 If .FncGET_MSG(21, 21) Then 'デバックメッセージ
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
-            ElseIf Ret2 = 2 Then
+            ElseIf intStatus = 2 Then
                 If .FncGET_MSG(22, 22) Then 'デバックメッセージ
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
@@ -2599,27 +2597,25 @@ Public Class mFrmSK5108
         'ファイルダイアログ表示 
         gobjCommDB.pfcCSV_Write_Main()
 
-        Dim Ret1 As String
-        Dim Ret2 As Integer
+        Dim intStatus As Integer
 
-        Ret1 = gobjCommDB.mstrCSV_Write_File_Name
-        Ret2 = gobjCommDB.mintCSV_Write_Status
+        intStatus = gobjCommDB.mintCSV_Write_Status
 
-        If Ret2 = 0 Then
+        If intStatus = 0 Then
             If gobjCommDB.FncGET_MSG(29, 29) Then       'デバックメッセージ
                 gFrmプリント範囲.CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1
             End If
             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
             'ファイル終了チェック
-        ElseIf Ret2 = 1 Then
+        ElseIf intStatus = 1 Then
             If gobjCommDB.FncGET_MSG(22, 22) Then 'デバックメッセージ
                 gFrmプリント範囲.CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1
             End If
             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
             'ファイル存在チェック
-        ElseIf Ret2 = 2 Then
+        ElseIf intStatus = 2 Then
             If gobjCommDB.FncGET_MSG(23, 23) Then 'デバックメッセージ
                 gFrmプリント範囲.CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1
             End If
@@ -2632,7 +2628,7 @@ Public Class mFrmSK5108
             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
         End If
 
-        subPDFFile_Out = Ret2
+        subPDFFile_Out = intStatus
 
     End Function
 

@@ -81,8 +81,6 @@ Public Class RptSK5108_Out
     End Sub
 
     Private Sub RptSK5108_FetchData(sender As Object, eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles Me.FetchData
-        Dim i As Integer = 0
-
         ' mintI is the next row to read. On an empty gdtbMain the first call ends the data and no
         ' detail row prints.
         If mintI > mintDitailMax - 1 Then
